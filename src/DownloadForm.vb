@@ -1,0 +1,46 @@
+Public Class DownloadForm
+    Dim MAJ2 As New Net.WebClient
+    Public DownloadLink As String
+    Public SaveFileDialog1 As New SaveFileDialog
+    Private Sub SaveFileButton_Click(sender As Object, e As EventArgs) Handles SaveFileButton.Click
+        Try
+            If SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
+                SaveFileButton.Visible = False
+                ProgressBar1.Visible = True
+                AddHandler MAJ2.DownloadProgressChanged, AddressOf MAJ2_ProgressChanged
+                AddHandler MAJ2.DownloadFileCompleted, AddressOf MAJ2_DownloadCompleted
+                ' A missing or malformed DownloadLink throws here and is reported by the Catch
+                ' below.
+                MAJ2.DownloadFileAsync(New Uri(DownloadLink), SaveFileDialog1.FileName)
+            End If
+        Catch ex As Exception
+            MsgBox("Téléchargement impossible : " & ex.Message, MsgBoxStyle.Critical, "Téléchargement du fichier impossible")
+        End Try
+    End Sub
+
+    Private Sub MAJ2_ProgressChanged(sender As Object, e As Net.DownloadProgressChangedEventArgs)
+        Dim bytesIn As Double = Double.Parse(e.BytesReceived.ToString())
+        Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
+        ' Computed before the check, so an unknown (-1) or zero total yields a negative or
+        ' non-finite value that is never applied; e.g. 512 of 2048 bytes gives 25.
+        Dim percentage As Double = bytesIn / totalBytes * 100
+        If totalBytes > 0 Then
+            ProgressBar1.Value = Integer.Parse(Math.Truncate(percentage).ToString())
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Runs after success, failure and cancellation alike.
+    ''' </summary>
+    Private Sub MAJ2_DownloadCompleted(sender As Object, e As ComponentModel.AsyncCompletedEventArgs)
+        ProgressBar1.Visible = False
+        SaveFileButton.Visible = True
+        Me.Close()
+    End Sub
+
+    Private Sub CancelFileButton_Click(sender As Object, e As EventArgs) Handles CancelFileButton.Click
+        MAJ2.CancelAsync()
+        Me.Close()
+    End Sub
+
+End Class
