@@ -4,7 +4,7 @@ Public Class DownloadFormTests
     ' Runs the start with a link on this thread. Once the prompt is up, does what the user
     ' does to it; each dialog that comes up is noted and answered on the X display with the
     ' next of the replies (shell commands; Return once they run out). A prompt still up
-    ' after eight seconds is closed, and the start then returns False.
+    ' after eight seconds is closed, and ClosedByItself is then False.
     Private Function Start(link As String, user As Action(Of DownloadForm), ParamArray replies As String()) As (ClosedByItself As Boolean, Dialogs As List(Of String))
         Dim form As DownloadForm = Nothing
         Dim dialogs As New List(Of String)
