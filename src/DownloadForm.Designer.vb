@@ -9,6 +9,10 @@ Partial Class DownloadForm
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing Then
+                MAJ2.Dispose()
+                SaveFileDialog1.Dispose()
+            End If
         Finally
             MyBase.Dispose(disposing)
         End Try

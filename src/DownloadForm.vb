@@ -15,6 +15,8 @@ Public Class DownloadForm
             End If
         Catch ex As Exception
             MsgBox("Téléchargement impossible : " & ex.Message, MsgBoxStyle.Critical, "Téléchargement du fichier impossible")
+            SaveFileButton.Visible = True
+            ProgressBar1.Visible = False
         End Try
     End Sub
 
@@ -35,12 +37,16 @@ Public Class DownloadForm
     Private Sub MAJ2_DownloadCompleted(sender As Object, e As ComponentModel.AsyncCompletedEventArgs)
         ProgressBar1.Visible = False
         SaveFileButton.Visible = True
+        If e.Cancelled OrElse e.Error IsNot Nothing Then
+            IO.File.Delete(SaveFileDialog1.FileName)
+            If Not e.Cancelled Then MsgBox("Téléchargement impossible : " & e.Error.Message, MsgBoxStyle.Critical, "Téléchargement du fichier impossible")
+        End If
         Me.Close()
     End Sub
 
     Private Sub CancelFileButton_Click(sender As Object, e As EventArgs) Handles CancelFileButton.Click
         MAJ2.CancelAsync()
-        Me.Close()
+        If MAJ2.IsBusy Then Me.Hide() Else Me.Close()
     End Sub
 
 End Class

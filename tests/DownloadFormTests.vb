@@ -155,7 +155,17 @@ Public Class DownloadFormTests
         Assert.False(visibleAfterAnnuler)
         server.Sent.Wait(10000)
         Threading.Thread.Sleep(500)
-        Assert.False(IO.File.Exists(path) AndAlso New IO.FileInfo(path).Length = served.Length)
+        Assert.False(IO.File.Exists(path))
+    End Sub
+
+    <Fact>
+    Public Sub FailedDownloadIsReportedAndLeavesNoFile()
+        Dim path = NewPath()
+        Dim run = Start("http://127.0.0.1:1/rapport.pdf", Sub(f) f.SaveFileButton.PerformClick(), Typed(path))
+        Assert.True(run.ClosedByItself)
+        Assert.Equal(2, run.Dialogs.Count)
+        Assert.Equal("Téléchargement du fichier impossible", run.Dialogs(1))
+        Assert.False(IO.File.Exists(path))
     End Sub
 
     <Fact>
