@@ -10,7 +10,7 @@ Partial Class DownloadForm
                 components.Dispose()
             End If
             If disposing Then
-                MAJ2.Dispose()
+                DownloadClient.Dispose()
                 SaveFileDialog1.Dispose()
             End If
         Finally

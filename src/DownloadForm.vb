@@ -1,5 +1,5 @@
 Public Class DownloadForm
-    Dim MAJ2 As New Net.WebClient
+    Dim DownloadClient As New Net.WebClient
     Public DownloadLink As String
     Public SaveFileDialog1 As New SaveFileDialog
     Private Sub SaveFileButton_Click(sender As Object, e As EventArgs) Handles SaveFileButton.Click
@@ -7,11 +7,11 @@ Public Class DownloadForm
             If SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                 SaveFileButton.Visible = False
                 ProgressBar1.Visible = True
-                AddHandler MAJ2.DownloadProgressChanged, AddressOf MAJ2_ProgressChanged
-                AddHandler MAJ2.DownloadFileCompleted, AddressOf MAJ2_DownloadCompleted
+                AddHandler DownloadClient.DownloadProgressChanged, AddressOf DownloadClient_ProgressChanged
+                AddHandler DownloadClient.DownloadFileCompleted, AddressOf DownloadClient_DownloadCompleted
                 ' A missing or malformed DownloadLink throws here and is reported by the Catch
                 ' below.
-                MAJ2.DownloadFileAsync(New Uri(DownloadLink), SaveFileDialog1.FileName)
+                DownloadClient.DownloadFileAsync(New Uri(DownloadLink), SaveFileDialog1.FileName)
             End If
         Catch ex As Exception
             MsgBox("Téléchargement impossible : " & ex.Message, MsgBoxStyle.Critical, "Téléchargement du fichier impossible")
@@ -20,7 +20,7 @@ Public Class DownloadForm
         End Try
     End Sub
 
-    Private Sub MAJ2_ProgressChanged(sender As Object, e As Net.DownloadProgressChangedEventArgs)
+    Private Sub DownloadClient_ProgressChanged(sender As Object, e As Net.DownloadProgressChangedEventArgs)
         Dim bytesIn As Double = Double.Parse(e.BytesReceived.ToString())
         Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
         ' Computed before the check, so an unknown (-1) or zero total yields a negative or
@@ -34,7 +34,7 @@ Public Class DownloadForm
     ''' <summary>
     ''' Runs after success, failure and cancellation alike.
     ''' </summary>
-    Private Sub MAJ2_DownloadCompleted(sender As Object, e As ComponentModel.AsyncCompletedEventArgs)
+    Private Sub DownloadClient_DownloadCompleted(sender As Object, e As ComponentModel.AsyncCompletedEventArgs)
         ProgressBar1.Visible = False
         SaveFileButton.Visible = True
         If e.Cancelled OrElse e.Error IsNot Nothing Then
@@ -45,8 +45,8 @@ Public Class DownloadForm
     End Sub
 
     Private Sub CancelFileButton_Click(sender As Object, e As EventArgs) Handles CancelFileButton.Click
-        MAJ2.CancelAsync()
-        If MAJ2.IsBusy Then Me.Hide() Else Me.Close()
+        DownloadClient.CancelAsync()
+        If DownloadClient.IsBusy Then Me.Hide() Else Me.Close()
     End Sub
 
 End Class

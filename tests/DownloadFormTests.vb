@@ -119,7 +119,7 @@ Public Class DownloadFormTests
         Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         Dim unknownTotal = Activator.CreateInstance(GetType(Net.DownloadProgressChangedEventArgs), flags, Nothing, {0, Nothing, 1000L, -1L}, Nothing)
         Using form As New DownloadForm
-            GetType(DownloadForm).GetMethod("MAJ2_ProgressChanged", flags).Invoke(form, {Nothing, unknownTotal})
+            GetType(DownloadForm).GetMethod("DownloadClient_ProgressChanged", flags).Invoke(form, {Nothing, unknownTotal})
             Assert.Equal(0, form.ProgressBar1.Value)
         End Using
     End Sub
