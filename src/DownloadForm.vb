@@ -21,13 +21,13 @@ Public Class DownloadForm
     End Sub
 
     Private Sub DownloadClient_ProgressChanged(sender As Object, e As Net.DownloadProgressChangedEventArgs)
-        Dim bytesIn As Double = Double.Parse(e.BytesReceived.ToString())
-        Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
+        Dim bytesIn As Double = e.BytesReceived
+        Dim totalBytes As Double = e.TotalBytesToReceive
         ' Computed before the check, so an unknown (-1) or zero total yields a negative or
         ' non-finite value that is never applied; e.g. 512 of 2048 bytes gives 25.
         Dim percentage As Double = bytesIn / totalBytes * 100
         If totalBytes > 0 Then
-            ProgressBar1.Value = Integer.Parse(Math.Truncate(percentage).ToString())
+            ProgressBar1.Value = CInt(Math.Truncate(percentage))
         End If
     End Sub
 
